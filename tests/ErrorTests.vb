@@ -1,0 +1,26 @@
+Imports BackgroundSend
+
+Public Class ErrorTests
+    Inherits ProgramTest
+
+    <Fact>
+    Public Sub MissingDataFileShowsStepAndReasonAndWindowStays()
+        StartWith(ThreeRecipients, "DataFilePath=/nowhere/Missing.xml")
+
+        Assert.True(WaitFor(Function() MessageBoxes.Count = 1))
+        Assert.Matches("State.Load: Error occurred at line 10\.  Reason: .*Missing\.xml", MessageBoxes(0))
+        Assert.True(Form.Visible)
+        Assert.Null(m_state)
+    End Sub
+
+    <Fact>
+    Public Sub CampaignWithoutMessageClassShowsStepAndReasonAndNothingIsSent()
+        StartWith(ThreeRecipients.Replace(" MessageClass=""IPM.Note""", ""))
+
+        Assert.True(WaitFor(Function() MessageBoxes.Count = 1))
+        Assert.Matches("State.Load: Error occurred at line 10\.  Reason: Object reference", MessageBoxes(0))
+        Assert.True(Form.Visible)
+        Assert.Null(m_state)
+        Assert.Empty(Messages("Outbox"))
+    End Sub
+End Class
