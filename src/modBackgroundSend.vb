@@ -56,7 +56,7 @@ Module modBackgroundSend
             m_backgroundProcessCopy.ReportProgress(progress.percentComplete, progress)
 
             errorLine = 6
-            If index = 0 And m_state.DisplayFirstMessage = 1 Then
+            If index = 0 AndAlso m_state.DisplayFirstMessage = 1 Then
                 mail.Display()
             End If
             mail.Send()
