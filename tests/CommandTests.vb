@@ -5,8 +5,8 @@ Public Class CommandTests
 
     <Fact>
     Public Sub CodesFromTheAddInShowSuspendResumeAndHaltTheRunningSend()
-        StartWith(ThreeRecipients, "SendMessageEveryNSeconds=1")
-        Assert.True(WaitFor(Function() Messages("Outbox").Count = 1))
+        StartWith(Sample, "SendMessageEveryNSeconds=1")
+        Assert.True(WaitForSent(1))
 
         Start.NextInstance("7")
         Assert.Equal("Sending", Setting("SendState"))
@@ -22,7 +22,7 @@ Public Class CommandTests
         Form.cmdOK.PerformClick()
         Start.NextInstance("3")
         Assert.True(Form.Visible)
-        Assert.True(WaitFor(Function() Messages("Outbox").Count = 2))
+        Assert.True(WaitForSent(2))
         Start.NextInstance("4")
         Assert.True(WaitFor(Function() Not Sending()))
         Threading.Thread.Sleep(1500)

@@ -5,7 +5,7 @@ Public Class ErrorTests
 
     <Fact>
     Public Sub MissingDataFileShowsStepAndReasonAndWindowStays()
-        StartWith(ThreeRecipients, "DataFilePath=/nowhere/Missing.xml")
+        StartWith(Sample, "DataFilePath=/nowhere/Missing.xml")
 
         Assert.True(WaitFor(Function() MessageBoxes.Count = 1))
         Assert.Matches("State.Load: Error occurred at line 10\.  Reason: .*Missing\.xml", MessageBoxes(0))
@@ -15,7 +15,7 @@ Public Class ErrorTests
 
     <Fact>
     Public Sub CampaignWithoutMessageClassShowsStepAndReasonAndNothingIsSent()
-        StartWith(ThreeRecipients.Replace(" MessageClass=""IPM.Note""", ""))
+        StartWith(Sample.Replace(" MessageClass=""IPM.Note""", ""))
 
         Assert.True(WaitFor(Function() MessageBoxes.Count = 1))
         Assert.Matches("State.Load: Error occurred at line 10\.  Reason: Object reference", MessageBoxes(0))

@@ -6,17 +6,14 @@ Imports BackgroundSend
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Starts the program as its start does, on a campaign of the sample template, with the settings that the
-''' add-in writes, for profile "Test": its store is MAPIStore\Test under local application data.
+''' Starts the program as its start does, for profile "Test": its store is MAPIStore\Test under local
+''' application data.
 ''' </summary>
 Public MustInherit Class ProgramTest
     Implements IDisposable
 
     Protected Const AppTitle As String = "ElnetoSoftware - Test"
-    Protected Const ThreeRecipients As String = "<Campaign MessageClass=""IPM.Note"" InternetCodepage=""65001"" SenderEntryId=""00AB"" SenderName=""Sales Team"" SenderEmailAddress=""sales@example.com"">" &
-        "<SendFromAccount>sales@example.com</SendFromAccount><BCCAddress>archive@example.com</BCCAddress>" &
-        "<Recipients><Recipient>ann@example.com</Recipient><Recipient>bob@example.com</Recipient><Recipient>cy@example.com</Recipient></Recipients></Campaign>"
-
+    Protected Shared ReadOnly Sample As String = File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "Spring.xml"))
     Private Shared ReadOnly LocalData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Protected Shared ReadOnly Store As String = Path.Combine(LocalData, "MAPIStore", "Test")
     Protected ReadOnly MessageBoxes As New List(Of String)
@@ -38,22 +35,16 @@ Public MustInherit Class ProgramTest
     End Class
 
     ''' <summary>
-    ''' Writes the campaign and the add-in's settings (nothing displayed, no waits, no send/receive, no
-    ''' report, unless a Key=Value says otherwise), then shows the main form as the start does.
+    ''' Writes the campaign beside a copy of the sample template, has the add-in's stand-in write its settings
+    ''' (Key=Value overrides), then shows the main form as the start does.
     ''' </summary>
     Protected Sub StartWith(ByVal campaign As String, ByVal ParamArray settings As String())
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "BackgroundSendTests")
-        Directory.CreateDirectory(folder)
-        File.Copy(Path.Combine(AppContext.BaseDirectory, "Spring.oft"), Path.Combine(folder, "Campaign.oft"), True)
-        File.WriteAllText(Path.Combine(folder, "Campaign.xml"), campaign)
+        Dim dataFile As String = Path.Combine(Path.GetTempPath(), "BackgroundSendTests", "Campaign.xml")
+        Directory.CreateDirectory(Path.GetDirectoryName(dataFile))
+        File.Copy(Path.Combine(AppContext.BaseDirectory, "Spring.oft"), Path.ChangeExtension(dataFile, ".oft"), True)
+        File.WriteAllText(dataFile, campaign)
         If Directory.Exists(Store) Then Directory.Delete(Store, True)
-
-        SaveSetting("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile", AppTitle)
-        For Each pair As String In {"DataFilePath=" & Path.Combine(folder, "Campaign.xml"), "SendState=Sending", "RecipientIndex=0",
-                                    "DisplayFirstMessage=0", "SendMessageEveryNSeconds=0", "PerformSendReceiveWanted=0",
-                                    "PerformSendReceive=0", "EmailWhenFinished=0"}.Concat(settings)
-            SaveSetting(AppTitle, "SendIndividually", pair.Split("="c)(0), pair.Substring(pair.IndexOf("="c) + 1))
-        Next
+        SendIndividually.Program.Main({dataFile, "Profile=Test"}.Concat(settings).ToArray())
 
         ' Message boxes are logged by the program, recorded here and closed, as a user would.
         SynchronizationContext.SetSynchronizationContext(New Windows.Forms.WindowsFormsSynchronizationContext())
@@ -86,6 +77,16 @@ Public MustInherit Class ProgramTest
             Thread.Sleep(20)
         Loop
         Return condition()
+    End Function
+
+    ''' <summary>
+    ''' Waits for that many messages in the Outbox, and a moment more. Mono's registry can lose a setting that two
+    ''' threads write at once, so a test acts while the worker waits between messages, not while it saves.
+    ''' </summary>
+    Protected Function WaitForSent(ByVal count As Integer) As Boolean
+        Dim sent As Boolean = WaitFor(Function() Messages("Outbox").Count = count)
+        Thread.Sleep(300)
+        Return sent
     End Function
 
     Protected Function Setting(ByVal key As String) As String

@@ -5,7 +5,7 @@ Public Class SendTests
 
     <Fact>
     Public Sub StartShowsCampaignSavedStateAndTheButtonsItAllows()
-        StartWith(ThreeRecipients, "SendState=Paused", "RecipientIndex=1")
+        StartWith(Sample, "SendState=Paused", "RecipientIndex=1")
 
         Assert.Equal("Spring sale: 20% off", Form.lblCampaignValue.Text)
         Assert.Equal("Paused", Form.lblProgressValue.Text)
@@ -18,7 +18,7 @@ Public Class SendTests
 
     <Fact>
     Public Sub SendPutsOneCopyOfTheTemplateForEachRecipientInTheOutbox()
-        StartWith(ThreeRecipients)
+        StartWith(Sample)
 
         Assert.True(WaitFor(Function() Form.lblProgressValue.Text.StartsWith("Finished sending at ")))
         Dim sent As List(Of String) = Messages("Outbox")
@@ -39,8 +39,8 @@ Public Class SendTests
 
     <Fact>
     Public Sub PauseStopsAfterTheCurrentMessageAndResumeSendsTheRestOnce()
-        StartWith(ThreeRecipients, "SendMessageEveryNSeconds=1")
-        Assert.True(WaitFor(Function() Messages("Outbox").Count = 1))
+        StartWith(Sample, "SendMessageEveryNSeconds=1")
+        Assert.True(WaitForSent(1))
 
         Form.cmdPause.PerformClick()
         Assert.True(WaitFor(Function() Form.lblProgressValue.Text = "Paused..."))
@@ -59,8 +59,8 @@ Public Class SendTests
 
     <Fact>
     Public Sub CancelSendsNothingMoreAndTurnsTheButtonsOff()
-        StartWith(ThreeRecipients, "SendMessageEveryNSeconds=1")
-        Assert.True(WaitFor(Function() Messages("Outbox").Count = 1))
+        StartWith(Sample, "SendMessageEveryNSeconds=1")
+        Assert.True(WaitForSent(1))
 
         Form.cmdCancel.PerformClick()
         Assert.True(WaitFor(Function() Not Sending()))
@@ -73,7 +73,8 @@ Public Class SendTests
 
     <Fact>
     Public Sub OkAndClosingHideTheWindowWhileSendingAndCloseItOnceCompleted()
-        StartWith(ThreeRecipients, "SendMessageEveryNSeconds=1")
+        StartWith(Sample, "SendMessageEveryNSeconds=1")
+        Assert.True(WaitForSent(1))
 
         Form.cmdOK.PerformClick()
         Assert.False(Form.Visible)
@@ -92,7 +93,7 @@ Public Class SendTests
     <Fact>
     Public Sub SettingsDisplayTheFirstMessageWaitDeliverEveryNAndReportWhenFinished()
         Dim started As Date = Now
-        StartWith(ThreeRecipients, "DisplayFirstMessage=1", "SendMessageEveryNSeconds=1", "PerformSendReceiveWanted=1",
+        StartWith(Sample, "DisplayFirstMessage=1", "SendMessageEveryNSeconds=1", "PerformSendReceiveWanted=1",
                   "PerformSendReceive=2", "EmailWhenFinished=1")
 
         Assert.True(WaitFor(Function() Form.lblProgressValue.Text.StartsWith("Finished sending at ")))

@@ -3,7 +3,7 @@
 '   SendIndividually.exe CAMPAIGN.xml [Key=Value ...]   Profile=NAME picks the profile (default Outlook); other
 '                                                        keys override the section SendIndividually.
 '   SendIndividually.exe --template FILE.oft SUBJECT HTMLBODY
-Module Program
+Public Module Program
 
     Function Main(ByVal args As String()) As Integer
         If args.Length = 4 AndAlso args(0) = "--template" Then
