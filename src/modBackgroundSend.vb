@@ -51,8 +51,9 @@ Module modBackgroundSend
             progress.lblProgressValue = "Sending " & (index + 1) & " of " & count
             progress.progressBarMin = 0
             progress.progressBarMax = count
-            progress.progressBarValue = index
-            progress.percentComplete = index * 100 \ count
+            ' Reported as it goes out, this message counts as done.
+            progress.progressBarValue = index + 1
+            progress.percentComplete = (index + 1) * 100 \ count
             m_backgroundProcessCopy.ReportProgress(progress.percentComplete, progress)
 
             errorLine = 6
