@@ -30,6 +30,7 @@ Module modBackgroundSend
         Dim address As String
         Dim mail As Redemption.RDOMail
         Dim progress As CUIState
+        Dim account As Redemption.RDOAccount = m_state.myRDOSession.Accounts(m_state.ItemSendFromAccount)
 
         For index As Integer = m_state.RecipientIndex To count - 1
             If m_backgroundProcessCopy.CancellationPending Then Exit Sub
@@ -42,7 +43,7 @@ Module modBackgroundSend
             mail.SenderEntryID = m_state.ItemSenderEntryId
             mail.SenderName = m_state.ItemSenderName
             mail.SenderEmailAddress = m_state.ItemSenderEmailAddress
-            mail.Account = m_state.myRDOSession.Accounts(m_state.ItemSendFromAccount)
+            mail.Account = account
             mail.BCC = m_state.ItemBCCAddress
             mail.Recipients.Add(address)
 
@@ -87,7 +88,7 @@ Module modBackgroundSend
             mail.BodyFormat = 1
             mail.SenderName = m_state.ItemSenderName
             mail.SenderEmailAddress = m_state.ItemSenderEmailAddress
-            mail.Account = m_state.myRDOSession.Accounts(m_state.ItemSendFromAccount)
+            mail.Account = account
             mail.Recipients.Add(m_state.ItemSenderEmailAddress)
             mail.Send()
         End If
