@@ -36,13 +36,13 @@ Public Class frmBackgroundProgress
 		lblProgressValue.Text = "Cancelled"
 		
 		' CancelAsync serves both pause and cancel, so the saved SendState is what
-		' RunWorkerCompleted uses to tell them apart. It is written before the worker is asked to
-		' stop.
+		' RunWorkerCompleted uses to tell them apart. It is written before the worker, if a send
+		' started one, is asked to stop.
 		SaveSetting(m_appTitle, "SendIndividually", "SendState", "Cancelled")
 		
 		SaveSetting(m_appTitle, "SendIndividually", "RecipientIndex", -1)
 		
-		m_backgroundProcess.CancelAsync()
+		If Not m_backgroundProcess Is Nothing Then m_backgroundProcess.CancelAsync()
 		
 		cmdPause.Enabled = False
 		cmdResume.Enabled = False

@@ -72,6 +72,17 @@ Public Class SendTests
     End Sub
 
     <Fact>
+    Public Sub CancelOfAPausedSendThatStartedNoWorkerTurnsTheButtonsOffWithoutAnError()
+        StartWith(Sample, "SendState=Paused", "RecipientIndex=1")
+
+        Form.cmdCancel.PerformClick()
+        Assert.Equal("Cancelled", Setting("SendState"))
+        Assert.Equal("-1", Setting("RecipientIndex"))
+        Assert.False(Form.cmdPause.Enabled Or Form.cmdResume.Enabled)
+        Assert.Empty(MessageBoxes)
+    End Sub
+
+    <Fact>
     Public Sub OkAndClosingHideTheWindowWhileSendingAndCloseItOnceCompleted()
         StartWith(Sample, "SendMessageEveryNSeconds=1")
         Assert.True(WaitForSent(1))
