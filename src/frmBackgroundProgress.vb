@@ -276,6 +276,13 @@ ErrorHandler:
 		
 		WriteToLog("RunWorkerCompleted", "RunWorkerCompleted event")
 		
+		' An error in DoWork is shown with its step and reason, and the send is not counted as
+		' finished.
+		If Not e.Error Is Nothing Then
+			YSUtil_MsgBox(e.Error.Message, MsgBoxStyle.OKOnly, My.Application.Info.AssemblyName & ".DoWork")
+			Exit Sub
+		End If
+		
 		' Any state other than Paused or Cancelled counts as finished, and the form is shown again
 		' even if it was hidden.
 		If m_state.SendState = "Paused" Then

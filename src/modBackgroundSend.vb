@@ -1,5 +1,3 @@
-Imports ElnetoShared
-
 ''' <summary>
 ''' What the progress window and the campaign share: the title that every setting is kept under, the
 ''' loaded campaign, the window's worker, and the send that the worker runs.
@@ -98,7 +96,8 @@ Module modBackgroundSend
 
 ErrHandler:
         errorString = "Error occurred at line " & errorLine & ".  Reason: " & Err().Description
-        CYSUtil.YSUtil_MsgBox((errorString), vbOKOnly, My.Application.Info.AssemblyName & ".DoWork")
+        ' Raised on, the error ends the worker, and the window shows it from RunWorkerCompleted.
+        Err.Raise(Err.Number, My.Application.Info.AssemblyName & ".DoWork", errorString)
     End Sub
 
 End Module

@@ -23,4 +23,15 @@ Public Class ErrorTests
         Assert.Null(m_state)
         Assert.Empty(Messages("Outbox"))
     End Sub
+
+    <Fact>
+    Public Sub ErrorWhileSendingShowsStepAndReasonAndIsNotReportedAsFinished()
+        StartWith(Sample, "SendMessageEveryNSeconds=soon")
+
+        Assert.True(WaitFor(Function() MessageBoxes.Count = 1 AndAlso Not Sending()))
+        Assert.Matches("DoWork: Error occurred at line 8\.  Reason: ", MessageBoxes(0))
+        Assert.Equal("Sending 1 of 3", Form.lblProgressValue.Text)
+        Assert.True(Form.cmdCancel.Enabled)
+        Assert.Single(Messages("Outbox"))
+    End Sub
 End Class
