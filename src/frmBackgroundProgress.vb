@@ -48,7 +48,7 @@ Public Class frmBackgroundProgress
 		cmdResume.Enabled = False
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.OK, "SendIndividually.cmdCancel_Click")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdCancel_Click")
 	End Sub
 	
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
@@ -88,7 +88,7 @@ ErrorHandler:
 		cmdPause.Enabled = False
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.OK, "SendIndividually.cmdPause_Click")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdPause_Click")
 	End Sub
 	
 	Private Sub cmdResume_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdResume.Click
@@ -116,7 +116,7 @@ ErrorHandler:
 		WriteToLog("cmdResume_Click", "DoWork called")
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.OK, "SendIndividually.cmdResume_Click")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdResume_Click")
 	End Sub
 	
 	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -268,7 +268,7 @@ ErrorHandler:
 		WriteToLog("ProgressChanged", "Recipient #: " & ProgressBar1.Value & " of " & ProgressBar1.Maximum)
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.OK, "BackgroundSend.ProgressChanged")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "BackgroundSend.ProgressChanged")
 	End Sub
 	
 	Private Sub m_backgroundProcess_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_backgroundProcess.RunWorkerCompleted
@@ -311,6 +311,6 @@ ErrorHandler:
 		End If
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.OK, "BackgroundSend.RunWorkerCompleted")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "BackgroundSend.RunWorkerCompleted")
 	End Sub
 End Class
