@@ -97,7 +97,7 @@ Module modBackgroundSend
 ErrHandler:
         errorString = "Error occurred at line " & errorLine & ".  Reason: " & Err().Description
         ' Raised on, the error ends the worker, and the window shows it from RunWorkerCompleted.
-        Err.Raise(Err.Number, My.Application.Info.AssemblyName & ".DoWork", errorString)
+        Err.Raise(Err.Number, , errorString)
     End Sub
 
 End Module
