@@ -55,7 +55,7 @@ ErrorHandler:
 		On Error GoTo ErrorHandler
 
         ' This value only records how far the handler got, for the error message.
-        Dim lngReplyID As Integer = 2
+        Dim errorLine As Integer = 2
 
         Dim current_state As String = GetSetting(m_appTitle, "SendIndividually", "SendState", "Idle")
 		
@@ -63,16 +63,16 @@ ErrorHandler:
 		' only hides the form so the worker keeps running.
 		If current_state = "Completed" Or current_state = "Cancelled" Then
 			WriteToLog("cmdOK_Click", "SendStateOnExit: " & current_state)
-			lngReplyID = 4
+			errorLine = 4
 			
 			Me.Close()
 		Else
-			lngReplyID = 6
+			errorLine = 6
 			Me.Hide()
 		End If
 		Exit Sub
 ErrorHandler: 
-		YSUtil_MsgBox("Error occurred at line " & lngReplyID & ".  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdOK")
+		YSUtil_MsgBox("Error occurred at line " & errorLine & ".  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdOK")
 	End Sub
 	
 	Private Sub cmdPause_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPause.Click
@@ -119,7 +119,7 @@ ErrorHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OKOnly, "SendIndividually.cmdResume_Click")
 	End Sub
 	
-	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+	Private Sub frmBackgroundProgress_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		On Error GoTo ErrorHandler
 		
 		WriteToLog("FormLoad", "Loading BackgroundSend")
