@@ -200,9 +200,6 @@ ErrorHandler:
 	End Sub
 	
 	Private Sub frmBackgroundProgress_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-		Dim Cancel As Boolean = eventArgs.Cancel
-		Dim UnloadMode As CloseReason = eventArgs.CloseReason
-		
 		Dim Hiding As Boolean = False
 		
 		If Not m_state Is Nothing Then
@@ -211,7 +208,7 @@ ErrorHandler:
 			If m_state.SendState = "Sending" Then
 				' Don't let the form close while we are sending
 				Me.Hide()
-				Cancel = True
+				eventArgs.Cancel = True
 				Hiding = True
 			End If
 		End If
@@ -221,8 +218,6 @@ ErrorHandler:
             m_backgroundProcess = Nothing
             m_backgroundProcessCopy = Nothing
 		End If
-		
-		eventArgs.Cancel = Cancel
 	End Sub
 	
 	Private Sub frmBackgroundProgress_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
