@@ -154,7 +154,7 @@ Friend Class CState
     End Property
     Public ReadOnly Property SendState() As String
         Get
-            SendState = CStr(GetSetting(m_appTitle, "SendIndividually", "SendState", "Idle"))
+            SendState = GetSetting(m_appTitle, "SendIndividually", "SendState", "Idle")
         End Get
     End Property
 
@@ -226,20 +226,12 @@ Friend Class CState
 
 ErrHandler:
         errorString = "Error occurred at line " & errorLine & ".  Reason: " & Err().Description
-        CYSUtil.YSUtil_MsgBox((errorString), vbOKOnly, My.Application.Info.AssemblyName & ".CState.Initialize")
+        CYSUtil.YSUtil_MsgBox(errorString, vbOKOnly, My.Application.Info.AssemblyName & ".CState.Initialize")
         Exit Function
 
     End Function
     Public Function IsLoaded() As Boolean
-        Dim result As Boolean
-
-        result = False
-
-        If m_myOriginalRDOMail IsNot Nothing Then
-            result = True
-        End If
-        IsLoaded = result
-
+        IsLoaded = m_myOriginalRDOMail IsNot Nothing
     End Function
     '*
     '* Here we need to load up an email and its recipient list from an xml file
@@ -249,7 +241,6 @@ ErrHandler:
         ' the step marker and returns False.
         On Error GoTo ErrHandler
 
-        Dim result As Boolean
         Dim errorString As String
         Dim doLoad As Boolean
         Dim errorLine As Integer
@@ -344,7 +335,6 @@ ErrHandler:
                     xmlCustomerList = xmlCustomer.ChildNodes
 
                     errorLine = 114
-                    xmlCustomer = Nothing
                     xmlCustomer = xmlCustomerList.Item(0)
                     WriteToLog("Load", "node.Name: " & xmlCustomer.Name)
                     m_itemSendFromAccount = xmlCustomer.InnerText
@@ -368,7 +358,7 @@ ErrHandler:
 
         Else
             errorString = "Error occurred.  Failed to load xml file at " & dataFilePath
-            CYSUtil.YSUtil_MsgBox((errorString), vbOKOnly, "SendIndividually.CState.Load")
+            CYSUtil.YSUtil_MsgBox(errorString, vbOKOnly, "SendIndividually.CState.Load")
         End If
 
         myXMLDoc = Nothing
@@ -415,25 +405,22 @@ ErrHandler:
 
 ErrHandler:
         errorString = "Error occurred at line " & errorLine & ".  Reason: " & Err().Description
-        CYSUtil.YSUtil_MsgBox((errorString), vbOKOnly, My.Application.Info.AssemblyName & ".State.Load")
+        CYSUtil.YSUtil_MsgBox(errorString, vbOKOnly, My.Application.Info.AssemblyName & ".State.Load")
         Exit Function
 
     End Function
     Public Function Save() As Boolean
         On Error GoTo ErrHandler
-        Dim result As Boolean
 
         Dim errorString As String
         Dim errorLine As Integer
-
-        result = False
 
         Save = True
         Exit Function
 
 ErrHandler:
         errorString = "Error occurred at line " & errorLine & ".  Reason: " & Err().Description
-        CYSUtil.YSUtil_MsgBox((errorString), vbOKOnly, My.Application.Info.AssemblyName & ".State.Save")
+        CYSUtil.YSUtil_MsgBox(errorString, vbOKOnly, My.Application.Info.AssemblyName & ".State.Save")
         Exit Function
 
     End Function
