@@ -30,19 +30,15 @@ Public Module CYSUtil
     ''' <summary>
     ''' The log file: ElnetoSoftware\ElnetoSoftware.log under the user's local application data.
     ''' </summary>
-    Private ReadOnly Property LogFilePath() As String
-        Get
-            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ElnetoSoftware", "ElnetoSoftware.log")
-        End Get
-    End Property
+    Private ReadOnly m_logFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "ElnetoSoftware", "ElnetoSoftware.log")
 
     ''' <summary>
     ''' Appends one dated line. The worker thread and the window both log, so writes are serialised.
     ''' </summary>
     Public Sub WriteToLog(ByVal where As String, ByVal text As String)
         SyncLock m_logLock
-            Directory.CreateDirectory(Path.GetDirectoryName(LogFilePath))
-            File.AppendAllText(LogFilePath, Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & where & ": " & text & Environment.NewLine)
+            Directory.CreateDirectory(Path.GetDirectoryName(m_logFilePath))
+            File.AppendAllText(m_logFilePath, Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & where & ": " & text & Environment.NewLine)
         End SyncLock
     End Sub
 
